@@ -23,7 +23,7 @@ SCHEMA
   MAJOR_VERSION=14
 }
 FUNCTION_BLOCK_DEFINITION NAME=""VALVE_CTRL"" CATEGORY=""Library/Composite Templates""
- user=""ADMIN"" time=1765879200/* ""16-Dec-2026 {10:00:00"" */
+ user=""ADMIN"" time=1765879200/* ""16-Dec-2026 10:00:00"" { */
 {
   DESCRIPTION=""Valve {open/close} logic""
   FUNCTION_BLOCK NAME=""CALC1"" DEFINITION=""CALC""
