@@ -48,14 +48,15 @@ Public Class FhxLoader
                     ElseIf c = """"c Then
                         inString = False
                         If current IsNot Nothing AndAlso stringKey IsNot Nothing Then
-                            Dim text = value.ToString()
-                            If stringKey = "NAME" OrElse stringKey = "TAG" Then
-                                If depth = 0 AndAlso stringKey = "NAME" Then name = text
-                                If depth = 0 AndAlso stringKey = "TAG" Then tag = text
-                            Else
-                                If depth = 0 AndAlso stringKey = "CATEGORY" Then current.Category = text
-                                current.AttributeValues.Add(text)
-                            End If
+                            Select Case stringKey
+                                Case "NAME"
+                                    If depth = 0 Then name = value.ToString()
+                                Case "TAG"
+                                    If depth = 0 Then tag = value.ToString()
+                                Case Else
+                                    If depth = 0 AndAlso stringKey = "CATEGORY" Then current.Category = value.ToString()
+                                    current.AttributeValues.Add(value.ToString())
+                            End Select
                         End If
                     Else
                         value.Append(c)
