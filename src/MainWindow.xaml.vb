@@ -41,8 +41,7 @@ Public Class MainWindow
 				If Not _loadedDocuments.Any(Function(doc) String.Equals(doc.FilePath, fileName, StringComparison.OrdinalIgnoreCase)) Then
 					' If a load throws, files added earlier in this batch stay loaded but the
 					' analysis is not rerun, so the grid keeps the previous results.
-					Dim loadedDoc = FhxLoader.Load(fileName)
-					_loadedDocuments.Add(loadedDoc)
+					_loadedDocuments.Add(FhxLoader.Load(fileName))
 				End If
 			Next
 
@@ -480,8 +479,7 @@ Public Class MainWindow
 			Dim dlg As New AboutWindow() With {.Owner = Me}
 			dlg.ShowDialog()
 		Catch ex As Exception
-			Dim verInfo = AppInfo.GetAppVersionString()
-			MessageBox.Show(Me, $"{verInfo}{Environment.NewLine}About dialog is unavailable.{Environment.NewLine}{ex.Message}",
+			MessageBox.Show(Me, $"{AppInfo.GetAppVersionString()}{Environment.NewLine}About dialog is unavailable.{Environment.NewLine}{ex.Message}",
 				"About DVUnused",
 				MessageBoxButton.OK,
 				MessageBoxImage.Information)
